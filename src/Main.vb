@@ -49,7 +49,7 @@ Public Class Main
     Dim domainKey As Microsoft.Win32.RegistryKey
     regKey = Registry.LocalMachine.OpenSubKey("SOFTWARE")
     phpKey = regKey.OpenSubKey("PW New Media")
-    domainKey = phpKey.OpenSubKey("Helm Extensions")
+    domainKey = phpKey?.OpenSubKey("Helm Extensions")
     Try
       ' Location must end with a path separator, since the file name is appended directly.
       Dim file As New System.IO.FileInfo(CType(domainKey.GetValue("Location") & "error.log", String))

@@ -52,7 +52,7 @@ Public Class Main
     domainKey = phpKey?.OpenSubKey("Helm Extensions")
     Try
       ' Location must end with a path separator, since the file name is appended directly.
-      Dim file As New System.IO.FileInfo(CType(domainKey.GetValue("Location") & "error.log", String))
+      Dim file As New System.IO.FileInfo(domainKey.GetValue("Location") & "error.log")
       Dim writer As StreamWriter = file.AppendText
       writer.WriteLine(Date.Now)
       writer.WriteLine(E.ToString)

@@ -31,7 +31,7 @@ Public Class Main
 
       Dim SF As Object = CreateObject("NorleVio.Hex.SystemFunctions", "")
       SF.UpdateDomains()
-      Sf.UpdateUsers()
+      SF.UpdateUsers()
       SF.UpdateNewsletters()
       SF.CheckLimits()
       SF.Close()

@@ -45,14 +45,14 @@ Public Class Main
 
   Protected Shared Function WriteError(ByVal E As Exception) As Object
     Dim regKey As Microsoft.Win32.RegistryKey
-    Dim phpKey As Microsoft.Win32.RegistryKey
-    Dim domainKey As Microsoft.Win32.RegistryKey
+    Dim vendorKey As Microsoft.Win32.RegistryKey
+    Dim extensionsKey As Microsoft.Win32.RegistryKey
     regKey = Registry.LocalMachine.OpenSubKey("SOFTWARE")
-    phpKey = regKey.OpenSubKey("PW New Media")
-    domainKey = phpKey?.OpenSubKey("Helm Extensions")
+    vendorKey = regKey.OpenSubKey("PW New Media")
+    extensionsKey = vendorKey?.OpenSubKey("Helm Extensions")
     Try
       ' Location must end with a path separator, since the file name is appended directly.
-      Dim file As New System.IO.FileInfo(domainKey.GetValue("Location") & "error.log")
+      Dim file As New System.IO.FileInfo(extensionsKey.GetValue("Location") & "error.log")
       Dim writer As StreamWriter = file.AppendText
       writer.WriteLine(Date.Now)
       writer.WriteLine(E.ToString)
